@@ -30,8 +30,7 @@ Public NotInheritable Class MainPage
         Dim Position As New BasicGeoposition()
         Position.Latitude = 33.854034
         Position.Longitude = 132.7798
-        Dim MapCenter As Geopoint = New Geopoint(Position)
-        myMap.Center = MapCenter
+        myMap.Center = New Geopoint(Position)
 
         Dim myIcon As New MapIcon()
         ' The pin takes its location from the map center, so both always use the same
@@ -55,10 +54,9 @@ Public NotInheritable Class MainPage
 
             cameraPosition.Latitude = 33.854034
             cameraPosition.Longitude = 132.7798
-            Dim ClickCenter As Geopoint = New Geopoint(cameraPosition)
             ' The camera sits 400 meters from the point, faces heading 135 degrees and is
             ' pitched 60 degrees.
-            Dim myscene3D = MapScene.CreateFromLocationAndRadius(ClickCenter,
+            Dim myscene3D = MapScene.CreateFromLocationAndRadius(New Geopoint(cameraPosition),
                                                                  400, 135, 60)
             ' If the scene cannot be set, the call returns False and the view stays as it was.
             Await myMap.TrySetSceneAsync(myscene3D)
@@ -70,10 +68,9 @@ Public NotInheritable Class MainPage
             Dim streetPosition = New BasicGeoposition()
             streetPosition.Latitude = 40.782001
             streetPosition.Longitude = -73.831703
-            Dim position = New Geopoint(streetPosition)
             ' The result is Nothing when no panorama lies near the point, and then the map
             ' keeps its current view.
-            Dim panorama = Await StreetsidePanorama.FindNearbyAsync(position)
+            Dim panorama = Await StreetsidePanorama.FindNearbyAsync(New Geopoint(streetPosition))
             If (panorama IsNot Nothing) Then
                 myMap.CustomExperience = New StreetsideExperience(panorama)
             End If
